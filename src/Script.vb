@@ -66,7 +66,8 @@ Public Class Script
         Dim EventsCount As Integer = ListView.Items.Count
         'Event Progress_Started
         RaiseEvent Progress_Started(EventsCount)
-        For Each Item As ListViewItem In ListView.Items
+        ' Walks a copy of the rows, since removing from the live collection would skip the next row.
+        For Each Item As ListViewItem In New ArrayList(ListView.Items)
             Index += 1
             If Item.Text = Convert.EventToString(e) Then
                 Item.Remove()
@@ -94,7 +95,7 @@ Public Class Script
                 IsRemoving = False
                 ' Steps over any run of Delay rows. If the list ends while still inside delays,
                 ' IsRemoving stays False and the position row is removed.
-                Do
+                Do While NextIndex <= ListView.Items.Count - 1
                     If ListView.Items.Item(NextIndex).Text = Convert.EventToString(Events.Delay) Then
                         NextIndex += 1
                     Else
@@ -106,7 +107,7 @@ Public Class Script
                             Exit Do
                         End If
                     End If
-                Loop Until NextIndex > ListView.Items.Count - 1
+                Loop
                 If IsRemoving = False Then
                     ListView.Items.RemoveAt(Index)
                     ' Steps back so that the next pass re-increments onto the row that moved into
@@ -329,8 +330,9 @@ Public Class Script
             If Ins.Count > 0 Then
                 For Each DX As DataIndex In Ins
                     ' Adding one to the stored Down value yields the matching Up, so an open
-                    ' ScrollDown (5) gets a ScrollUp (6).
-                    InsertScriptItem(DX.Index + DXx, New ScriptItem(Events.MouseEvent, Convert.MouseEventToString(CType(CInt(CDbl(DX.Data) + 1), MouseEvents))))
+                    ' ScrollDown (5) gets a ScrollUp (6). The index also counts the Key Ups
+                    ' already inserted before this Down.
+                    InsertScriptItem(DX.Index + DXx + Outs.FindAll(Function(O) O.Index < DX.Index).Count, New ScriptItem(Events.MouseEvent, Convert.MouseEventToString(CType(CInt(CDbl(DX.Data) + 1), MouseEvents))))
                     Inserted += 1
                     DXx += 1
                 Next
