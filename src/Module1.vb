@@ -10,8 +10,8 @@ Module Module1
         End Sub
     End Structure
     ''' <summary>
-    ''' Keeps the entries whose Data matches, starts with the first of them and swaps when Index
-    ''' minus DeltaIndex is below D; with no match, Data is Nothing.
+    ''' Keeps the entries whose Data matches and returns the one whose Index lies nearest
+    ''' DeltaIndex, the first of them on a tie; with no match, Data is Nothing.
     ''' </summary>
     Public Function GetDataIndexEntry(ByVal DeltaIndex As Integer, ByVal Data As String, ByVal List As List(Of DataIndex)) As DataIndex
         'It is possible that they may be several
@@ -25,8 +25,8 @@ Module Module1
             Dim D As Integer = Math.Abs(S.Item(0).Index - DeltaIndex)
             Dim I As DataIndex = S.Item(0)
             For Each D_I As DataIndex In S
-                If (D_I.Index - DeltaIndex) < D Then
-                    D = D_I.Index
+                If Math.Abs(D_I.Index - DeltaIndex) < D Then
+                    D = Math.Abs(D_I.Index - DeltaIndex)
                     I = D_I
                 End If
             Next

@@ -157,6 +157,7 @@ Public Class Script
     Sub MergeWithAScript(ByVal Location As String, Optional ByVal StartIndex As Integer = -1)
         If StartIndex < 0 Then StartIndex = ListView.Items.Count
         Dim ScriptItems As List(Of ScriptItem) = GetScriptItems(Location)
+        If ScriptItems Is Nothing Then Throw New IO.IOException("Cannot read the script " & Location)
         Dim Index As Integer = 0
         'Event Progress_Started
         RaiseEvent Progress_Started(ScriptItems.Count)
@@ -365,6 +366,7 @@ Public Class Script
     ''' </summary>
     Shared Sub Update(ByVal Location As String)
         Dim Items As List(Of ScriptItem) = GetScriptItems(Location)
+        If Items Is Nothing Then Throw New IO.IOException("Cannot read the script " & Location)
         Dim C As Integer = Items.Count
         For Index As Integer = 1 To C * 2 - 1 Step 2
             If Index < C * 2 - 1 Then
@@ -403,26 +405,27 @@ Public Class Script
             ' Index, which starts at 1 when a tag line is present.
             Dim ItemsCount As Integer = GetScriptItemsCount(Location)
             Dim Items As List(Of ScriptItem) = New List(Of ScriptItem)
-            Dim SR As IO.StreamReader = IO.File.OpenText(Location)
-            Dim Line As String = SR.ReadLine
-            Dim Index As Integer = 0
-            If Line = VersionTag Then
-                Line = SR.ReadLine()
-                Index = 1
-            End If
-            'Event Progress_Started
-            RaiseEvent Progress_Started(ItemsCount)
-            Do
-                Items.Add(DecryptToScriptItem(Line))
-                Index += 1
-                'Event Progress
-                RaiseEvent Progress(Index, ItemsCount)
-                Line = SR.ReadLine()
-            Loop Until Line = Nothing
-            'Event Progress_Ended
-            RaiseEvent Progress_Ended()
-            SR.Close()
-            Line = Nothing
+            Using SR As IO.StreamReader = IO.File.OpenText(Location)
+                Dim Line As String = SR.ReadLine
+                Dim Index As Integer = 0
+                If Line = VersionTag Then
+                    Line = SR.ReadLine()
+                    Index = 1
+                End If
+                'Event Progress_Started
+                RaiseEvent Progress_Started(ItemsCount)
+                Do Until Line = Nothing
+                    Items.Add(DecryptToScriptItem(Line))
+                    Index += 1
+                    'Event Progress
+                    RaiseEvent Progress(Index, ItemsCount)
+                    Line = SR.ReadLine()
+                Loop
+                'Event Progress_Ended
+                RaiseEvent Progress_Ended()
+                SR.Close()
+                Line = Nothing
+            End Using
             Return Items
         Catch ex As Exception
             Return Nothing
@@ -492,29 +495,30 @@ Public Class Script
         If ScriptLocation <> Nothing Then
             Location = ScriptLocation
         End If
-        Dim SR As IO.StreamReader = IO.File.OpenText(Location)
-        Dim Line As String = SR.ReadLine
-        Dim Index As Integer = 0
-        If Line = VersionTag Then
-            Line = SR.ReadLine()
-            Index = 1
-        End If
-        Dim ItemsCount As Integer = GetScriptItemsCount(Location)
-        'Event Progress_Started
-        RaiseEvent Progress_Started(ItemsCount)
-        Dim SI As ScriptItem
-        Do
-            SI = DecryptToScriptItem(Line)
-            ListView.Items.Add(Convert.ScriptItemToListViewItem(SI))
-            Index += 1
-            'Event Progress
-            RaiseEvent Progress(Index, ItemsCount)
-            Line = SR.ReadLine
-        Loop Until Line = Nothing
-        'Event Progress_Ended
-        RaiseEvent Progress_Ended()
-        SR.Close()
-        Line = Nothing
+        Using SR As IO.StreamReader = IO.File.OpenText(Location)
+            Dim Line As String = SR.ReadLine
+            Dim Index As Integer = 0
+            If Line = VersionTag Then
+                Line = SR.ReadLine()
+                Index = 1
+            End If
+            Dim ItemsCount As Integer = GetScriptItemsCount(Location)
+            'Event Progress_Started
+            RaiseEvent Progress_Started(ItemsCount)
+            Dim SI As ScriptItem
+            Do Until Line = Nothing
+                SI = DecryptToScriptItem(Line)
+                ListView.Items.Add(Convert.ScriptItemToListViewItem(SI))
+                Index += 1
+                'Event Progress
+                RaiseEvent Progress(Index, ItemsCount)
+                Line = SR.ReadLine
+            Loop
+            'Event Progress_Ended
+            RaiseEvent Progress_Ended()
+            SR.Close()
+            Line = Nothing
+        End Using
     End Sub
     '*****************************************************************************
     Shared Function EncryptScriptItem(ByVal SItem As ScriptItem) As String

@@ -170,6 +170,9 @@ Public Class ScriptTests
         T.Load(F)
         Assert.Equal({MP & "10,20", MS & "Left Down", D & "15", KD & "Enter"}, Rows(T))
         Assert.Throws(Of IO.FileNotFoundException)(Sub() T.Load(F & ".missing"))
+        Make().Save(F)
+        T.Load(F)
+        Assert.Equal(0, T.ScriptItemsCount())
     End Sub
 
     <Fact>
