@@ -610,7 +610,7 @@ Public Class Script
         Shared Function ListViewItemToScriptItem(ByVal ListViewItem As ListViewItem) As ScriptItem
             ' Reads the text as the event type and the second column as the parameter, the same
             ' layout that ScriptItemToListViewItem builds.
-            Return New ScriptItem(StringToEvent(ListViewItem.Text), CType(ListViewItem.SubItems(1).Text, String))
+            Return New ScriptItem(StringToEvent(ListViewItem.Text), ListViewItem.SubItems(1).Text)
         End Function
         Shared Function ScriptItemToListViewItem(ByVal ScriptItem As ScriptItem) As ListViewItem
             Dim LVI As New ListViewItem
